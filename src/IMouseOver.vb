@@ -19,6 +19,8 @@ Public Interface IMouseOver
     ''' <remarks></remarks>
     Function MouseOver(e As MouseEventArgs) As Boolean
 
+    Property allowHightlighting() As Boolean
+
 
 
 

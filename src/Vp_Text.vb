@@ -202,7 +202,6 @@ Public Class vp_Text
     Public Sub New(ByRef _Viewport As vp_Viewport)
         MyClass.new()
         Viewport = _Viewport
-        AddHandler Viewport.FontSize, AddressOf OnFontSize
     End Sub
 
 #End Region

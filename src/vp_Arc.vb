@@ -179,7 +179,7 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
                                        DXFColor, _
                                        .LConv(MP.X), _
                                        .LConv(MP.Y), _
-                                       .LConv(MP.Y), _
+                                       .LConv(MP.Z), _
                                        .LConv(_Radius), _
                                        di, _
                                        an)

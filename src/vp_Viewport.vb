@@ -1,4 +1,4 @@
-Imports HDFrame
+Imports Print_PHYSICAL = HDFrame.Print_PHYSICAL
 ''' <summary>
 ''' Maps drawing world coordinates to cover pixels, and to printer space while printing. It
 ''' holds the zoom and pan state and passes cover mouse events to the registered hover, click
@@ -1096,6 +1096,7 @@ Public Class vp_Viewport
 
     Private Sub m_Cover_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles m_Cover.MouseDown
         'Mouse pressd
+        RaiseEvent MouseDown(sender, e)
         m_MouseStart.X = e.X
         m_MouseStart.Y = e.Y
 
