@@ -121,6 +121,7 @@ Public Class MeasureDistance : Implements IMeasureDistance
             '光标改变
             Me._BufferCursor = Me._Parent.Viewport.Cover.Cursor
             Me._Parent.Viewport.Cover.Cursor = Me._MeasureCursor
+            Me._IsMeasuring = True
             Me.OnStarted()
         End If
     End Sub
@@ -295,6 +296,7 @@ Public Class MeasureDistance : Implements IMeasureDistance
             ' Repainting removes the rubber-band line drawn directly on the cover.
             Me._Parent.Viewport.Cover.Invalidate()
         End If
+        Me._IsMeasuring = False
         Me.OnStoped()
     End Sub
 

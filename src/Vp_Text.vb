@@ -15,6 +15,10 @@ Public Class vp_Text
         Set(ByVal value As vp_Viewport)
             ' Subscribes to the new viewport so that size and font changes reach this text. A
             ' Nothing viewport leaves it without a subscription.
+            If Not Viewport Is Nothing Then
+                RemoveHandler Viewport.FontSize, AddressOf OnFontSize
+                RemoveHandler Viewport.FontChanged, AddressOf OnFontChanged
+            End If
             MyBase.Viewport = value
             If Not Viewport Is Nothing Then
                 AddHandler Viewport.FontSize, AddressOf OnFontSize
