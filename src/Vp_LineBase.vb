@@ -129,7 +129,7 @@ Public MustInherit Class vp_AreaBasis
             ' In fax mode any fill is drawn white and no fill stays transparent, so areas carry no
             ' colour or grey fill.
             If Viewport.OptimizedForFax Then
-                If FillColor <> Drawing.Color.Transparent Then
+                If mFillColor <> Drawing.Color.Transparent Then
                     Return System.Drawing.Color.White
                 Else
                     Return System.Drawing.Color.Transparent

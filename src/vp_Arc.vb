@@ -196,6 +196,7 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
 
         mMPoint.X += dx
         mMPoint.Y += dy
+        mMPoint.Z += dz
 
         mStartAnglePoint.X += dx
         mStartAnglePoint.Y += dy
@@ -357,6 +358,8 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
         mEndAnglePoint.X *= x
         mEndAnglePoint.Y *= y
         mEndAnglePoint.Z *= z
+
+        _Radius *= Math.Abs(x)
 
         Call SetMinMax()
     End Sub

@@ -145,7 +145,9 @@ Public NotInheritable Class vp_Picture
             Call DXFFormat.Obj.DXF_Layer(DXFLayer)
 
             For i As Integer = 0 To m_ObjList.Count - 1
-                m_ObjList(i).DXF()
+                If m_ObjList(i).Visible Then
+                    m_ObjList(i).DXF()
+                End If
             Next
             Call DXFFormat.Obj.DXF_Close()
         End If

@@ -1096,12 +1096,12 @@ Public Class vp_Viewport
 
     Private Sub m_Cover_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles m_Cover.MouseDown
         'Mouse pressd
-        RaiseEvent MouseDown(sender, e)
         m_MouseStart.X = e.X
         m_MouseStart.Y = e.Y
 
         m_Cover.Select()
         _CurrentSubTrans = GetSubTrans(e.X, e.Y)
+        RaiseEvent MouseDown(sender, e)
         ' Zoom-window mode takes the press before dragging and clicking. Only the start point
         ' is stored here; MouseMove draws the rectangle.
         If m_Status = eStatus.ZoomWindow Then

@@ -6,10 +6,11 @@ Namespace Math
     Public Class VectorGeo
 
         ''' <summary>
-        ''' True when p lies to the right of the directed line from a to b.
+        ''' True when p lies to the right of the directed line from a to b, with Y pointing down as
+        ''' on the screen: the cross product (b - a) x (p - a) is positive.
         ''' </summary>
         Public Shared Function IsPointOnRightSide(ByVal a As Vector2D, ByVal b As Vector2D, ByVal p As Vector2D) As Boolean
-            Return (b.X - a.X) * (p.Y - a.Y) - (b.Y - a.Y) * (p.X - a.X) < 0
+            Return (b.X - a.X) * (p.Y - a.Y) - (b.Y - a.Y) * (p.X - a.X) > 0
         End Function
 
     End Class
