@@ -43,8 +43,12 @@ Public Class ChangeObjectTests
         AssertRect(-10, 0, 10, 10, arc.Bounds)
         ' The 0° axis flips Y: the quarter arc lies below the X axis now.
         arc.Mirror(New vp_Point(0, 0), 0)
-        arc.Move(5, 5)
+        arc.Move(5, 5, 3)
         AssertRect(-5, -5, 10, 10, arc.Bounds)
+        Assert.Equal(3.0, arc.MPoint.Z)
+        ' Scaling scales the radius with the points.
+        arc.Scaling(2, 2, 1)
+        Assert.Equal(20.0, arc.Radius)
 
         Dim cir As New vp_Circle()
         c.Picture.Add(cir)

@@ -63,6 +63,8 @@ Public Class DimensionLineTests
         d.SetValue(0, 0, 3000, 0, "", vp_DimensionalObject.DL_TextAlign.eDLText_Right)
         c.Draw()
         Assert.Equal(3000, d.Text.InsertPoint.X, 2)
+        ' Draw places the label as SetValue does: starting at the right end.
+        Assert.Equal(StringAlignment.Near, d.Text.HorizontalAlignment)
         d.SetValue(0, 0, 3000, 0, "", vp_DimensionalObject.DL_TextAlign.eDLText_Left)
         c.Draw()
         Assert.Equal(0, d.Text.InsertPoint.X, 2)

@@ -35,13 +35,14 @@ Public Class DxfTests
         Dim gl As New vp_Line(c.Viewport) : grp.Add(gl) : gl.SetValue(5000, 0, 6000, 0)
         Dim gh As New vp_Line(c.Viewport) : grp.Add(gh) : gh.SetValue(9000, 0, 9500, 0) : gh.Visible = False
         Dim d As New vp_Dimensional_Line(c.Viewport) : c.Picture.Add(d) : d.SetValue(0, 0, 3000, 0, "")
+        Dim hid As New vp_Line(c.Viewport) : c.Picture.Add(hid) : hid.SetValue(7000, 0, 8000, 0) : hid.Visible = False
         c.Draw()
         Dim file = IO.Path.GetTempFileName()
         c.Picture.DXF(file)
         Dim e = Entities(file)
         IO.File.Delete(file)
         ' Polygon: 3 closed edges, polyline: 1 edge, group: its visible line only, dimension
-        ' line: label and its 5 visible lines (no reference line, no arrows).
+        ' line: label and its 5 visible lines (no reference line, no arrows); no hidden line.
         Assert.Equal("LINE ARC TEXT ARC LINE LINE LINE LINE LINE TEXT LINE LINE LINE LINE LINE",
                      String.Join(" ", e.ConvertAll(Function(x) x("0"))))
         Assert.Equal("3.0", e(0)("11"))

@@ -23,6 +23,7 @@ Public Class MeasureTests
     <Fact>
     Public Sub TwoClicksNearLineEndsMeasureTheirDistance()
         Assert.NotEqual(cursor, c.Cover.Cursor)
+        Assert.True(m.IsMeasuring)
         c.Cover.Press(MouseButtons.Left, 25, 91) ' 5.1 px from (20,90): nothing
         Assert.Null(m.StartPoint)
         c.Cover.Press(MouseButtons.Left, 23, 87) ' 4.2 px
@@ -32,6 +33,7 @@ Public Class MeasureTests
         Assert.Same(line.EndPoint, m.EndPoint)
         Assert.Equal(Math.Sqrt(100 ^ 2 + 50 ^ 2), m.Distance, 9)
         Assert.Equal(cursor, c.Cover.Cursor)
+        Assert.False(m.IsMeasuring)
         c.Cover.Press(MouseButtons.Left, 20, 90)
         Assert.Equal(1, stops)
     End Sub

@@ -135,8 +135,13 @@ Public Class MouseTests
         part.Transformation = New Drawing2D.Matrix(1, 0, 0, 1, 100, 20)
         c.Viewport.SubTransformationAeras.Add(part)
         c.Draw()
-        Dim downs As New List(Of Point)
-        AddHandler c.Viewport.MouseDown, Sub(o, e) downs.Add(e.Location)
+        ' A MouseDown handler already sees the area's world.
+        Dim downs As New List(Of Double)
+        AddHandler c.Viewport.MouseDown, Sub(o, e)
+                                             Dim wx, wy As Double
+                                             c.Viewport.GetWorldCoordinates(e.X, e.Y, wx, wy)
+                                             downs.Add(wx)
+                                         End Sub
 
         ' Screen (120,60) is world (110,30), in the group's own world (10,10).
         c.Cover.Press(MouseButtons.Left, 120, 60)
@@ -148,7 +153,7 @@ Public Class MouseTests
         c.Cover.Press(MouseButtons.Left, 60, 60)
         c.Viewport.GetWorldCoordinates(60, 60, x, y)
         Assert.Equal({50.0, 30.0}, {x, y})
-        Assert.Equal({New Point(120, 60), New Point(60, 60)}, downs)
+        Assert.Equal({10.0, 50.0}, downs)
     End Sub
 
 End Class

@@ -96,6 +96,10 @@ Public Class TextTests
         c.Draw()
         ' Lime greys to 255 * 0.59 = 150.45, so 150.
         Assert.Equal(Color.FromArgb(150, 150, 150).ToArgb(), c.Pixel(100, 50).ToArgb())
+        ' Both at once: the unfilled circle still shows the line through it.
+        c.Viewport.OptimizedForFax = True
+        c.Draw()
+        Assert.Equal(Color.FromArgb(150, 150, 150).ToArgb(), c.Pixel(140, 50).ToArgb())
     End Sub
 
 End Class
