@@ -119,12 +119,7 @@ Public Class DXFFormat
     Public Sub DXF_Line(ByVal Layer As String, ByVal Color As Integer, _
                         ByVal x1 As Double, ByVal y1 As Double, ByVal z1 As Double, _
                         ByVal x2 As Double, ByVal y2 As Double, ByVal z2 As Double)
-        Add(mEntities, 0, "LINE")
-        Add(mEntities, 8, Layer)
-        Add(mEntities, 62, Color)
-        Add(mEntities, 10, x1)
-        Add(mEntities, 20, y1)
-        Add(mEntities, 30, z1)
+        AddEntity("LINE", Layer, Color, x1, y1, z1)
         Add(mEntities, 11, x2)
         Add(mEntities, 21, y2)
         Add(mEntities, 31, z2)
@@ -136,12 +131,7 @@ Public Class DXFFormat
     Public Sub DXFARC(ByVal Layer As String, ByVal Color As Integer, _
                       ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal r As Double, _
                       ByVal StartAngle As Double, ByVal EndAngle As Double)
-        Add(mEntities, 0, "ARC")
-        Add(mEntities, 8, Layer)
-        Add(mEntities, 62, Color)
-        Add(mEntities, 10, x)
-        Add(mEntities, 20, y)
-        Add(mEntities, 30, z)
+        AddEntity("ARC", Layer, Color, x, y, z)
         Add(mEntities, 40, r)
         Add(mEntities, 50, StartAngle)
         Add(mEntities, 51, EndAngle)
@@ -154,12 +144,7 @@ Public Class DXFFormat
     Public Sub DXF_Text(ByVal Layer As String, ByVal Color As Integer, _
                         ByVal x As Double, ByVal y As Double, ByVal z As Double, _
                         ByVal Height As Double, ByVal Alignment As Integer, ByVal Angle As Double, ByVal Text As String)
-        Add(mEntities, 0, "TEXT")
-        Add(mEntities, 8, Layer)
-        Add(mEntities, 62, Color)
-        Add(mEntities, 10, x)
-        Add(mEntities, 20, y)
-        Add(mEntities, 30, z)
+        AddEntity("TEXT", Layer, Color, x, y, z)
         Add(mEntities, 40, Height)
         Add(mEntities, 1, Text)
         Add(mEntities, 50, Angle)
@@ -171,6 +156,19 @@ Public Class DXFFormat
         End If
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' The groups every entity starts with: its type, layer, colour and first point.
+    ''' </summary>
+    Private Sub AddEntity(ByVal Type As String, ByVal Layer As String, ByVal Color As Integer, _
+                          ByVal x As Double, ByVal y As Double, ByVal z As Double)
+        Add(mEntities, 0, Type)
+        Add(mEntities, 8, Layer)
+        Add(mEntities, 62, Color)
+        Add(mEntities, 10, x)
+        Add(mEntities, 20, y)
+        Add(mEntities, 30, z)
+    End Sub
 
     ''' <summary>
     ''' One group: the code on one line, the value on the next, numbers with a decimal point.
