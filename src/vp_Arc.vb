@@ -237,6 +237,11 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
         Geo.Mirror(mMidAnglePoint, BasisPoint, Angle)
         Geo.Mirror(mEndAnglePoint, BasisPoint, Angle)
 
+        ' A mirror turns the arc's direction round, so start and end change places.
+        Dim help As vp_Point = mStartAnglePoint
+        mStartAnglePoint = mEndAnglePoint
+        mEndAnglePoint = help
+
         Call SetMinMax()
 
     End Sub 'Mirror
@@ -360,6 +365,13 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
         mEndAnglePoint.Z *= z
 
         _Radius *= Math.Abs(x)
+
+        ' A negative factor on one axis mirrors the arc, so start and end change places.
+        If x * y < 0 Then
+            Dim help As vp_Point = mStartAnglePoint
+            mStartAnglePoint = mEndAnglePoint
+            mEndAnglePoint = help
+        End If
 
         Call SetMinMax()
     End Sub

@@ -134,14 +134,14 @@ Public NotInheritable Class vp_Picture
         ' Nothing is written if the file cannot be started. Limits and VPORT come from the canvas
         ' Min/Max before any entity is written.
         If DXFFormat.Obj.DXF_Start(FileName, 1) Then
-            Call DXFFormat.Obj.DXF_Limiten(ViewPort.Min.X, _
-                                            ViewPort.Max.X, _
-                                            ViewPort.Min.Y, _
-                                            ViewPort.Max.Y)
-            Call DXFFormat.Obj.DXF_VPORT(ViewPort.Min.X, _
-                                          ViewPort.Max.X, _
-                                          ViewPort.Min.Y, _
-                                          ViewPort.Max.Y)
+            Call DXFFormat.Obj.DXF_Limiten(ViewPort.LConv(ViewPort.Min.X), _
+                                            ViewPort.LConv(ViewPort.Max.X), _
+                                            ViewPort.LConv(ViewPort.Min.Y), _
+                                            ViewPort.LConv(ViewPort.Max.Y))
+            Call DXFFormat.Obj.DXF_VPORT(ViewPort.LConv(ViewPort.Min.X), _
+                                          ViewPort.LConv(ViewPort.Max.X), _
+                                          ViewPort.LConv(ViewPort.Min.Y), _
+                                          ViewPort.LConv(ViewPort.Max.Y))
             Call DXFFormat.Obj.DXF_Layer(DXFLayer)
 
             For i As Integer = 0 To m_ObjList.Count - 1

@@ -50,6 +50,18 @@ Public Class ChangeObjectTests
         arc.Scaling(2, 2, 1)
         Assert.Equal(20.0, arc.Radius)
 
+        ' A mirror turns an arc's direction round. In the 1:1 frame, the quarter 0° to 90° about
+        ' (75, 37.5) mirrored on its 0° axis shows at 315° (pixel 99, 67), not at 45° (99, 38);
+        ' the one about (-140, 40) scaled by (-1, 1) shows at 135° (136, 36), not at 45° (164, 36).
+        Dim f = DrawingTests.Framed()
+        Dim ma As New vp_Arc(f.Viewport) : f.Picture.Add(ma) : ma.SetValue(75, 37.5, 20, 0, 90)
+        ma.Mirror(New vp_Point(75, 37.5), 0)
+        Dim sa As New vp_Arc(f.Viewport) : f.Picture.Add(sa) : sa.SetValue(-140, 40, 20, 0, 90)
+        sa.Scaling(-1, 1, 1)
+        f.Draw()
+        Assert.Equal({True, False, True, False}, Array.ConvertAll({New Point(99, 67), New Point(99, 38), New Point(136, 36), New Point(164, 36)},
+                                                                  Function(p) TextTests.Ink(f, New Rectangle(p.X - 2, p.Y - 2, 5, 5)) > 0))
+
         Dim cir As New vp_Circle()
         c.Picture.Add(cir)
         cir.SetValue(10, 0, 5)

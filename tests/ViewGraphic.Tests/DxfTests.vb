@@ -40,6 +40,11 @@ Public Class DxfTests
         Dim file = IO.Path.GetTempFileName()
         c.Picture.DXF(file)
         Dim e = Entities(file)
+        ' The header limits are in the export unit too: $LIMMAX is the group line's end, 6000 mm,
+        ' and the arc's top, 2433 mm.
+        Dim l = IO.File.ReadAllLines(file)
+        Dim lim = Array.IndexOf(l, "$LIMMAX")
+        Assert.Equal({"6.0", "2.433013"}, {l(lim + 2), l(lim + 4)})
         IO.File.Delete(file)
         ' Polygon: 3 closed edges, polyline: 1 edge, group: its visible line only, dimension
         ' line: label and its 5 visible lines (no reference line, no arrows); no hidden line.
