@@ -546,13 +546,15 @@ Public Class Geo
 
         '看直线是否通过多边形
         '判断交点的个数，是奇数在为在多边形内，偶数表示点在多边形外
+        ' An edge counts only when one end lies above the ray and the other at or below it, so a
+        ' vertex on the ray is counted once, and not at all where the outline only touches it.
         For i = 0 To n - 1
-            If CutLines(point.X, point.Y, rightX, point.Y, points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, True, True) IsNot Nothing Then
+            If (points(i).Y > point.Y) <> (points(i + 1).Y > point.Y) AndAlso CutLines(point.X, point.Y, rightX, point.Y, points(i).X, points(i).Y, points(i + 1).X, points(i + 1).Y, True, True) IsNot Nothing Then
                 nC += 1
             End If
         Next
 
-        If CutLines(point.X, point.Y, rightX, point.Y, points(0).X, points(0).Y, points(n).X, points(n).Y, True, True) IsNot Nothing Then
+        If (points(0).Y > point.Y) <> (points(n).Y > point.Y) AndAlso CutLines(point.X, point.Y, rightX, point.Y, points(0).X, points(0).Y, points(n).X, points(n).Y, True, True) IsNot Nothing Then
             nC += 1
         End If
         ' nC/2 has a fractional part only when nC is odd. An odd count means inside; for example

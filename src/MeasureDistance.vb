@@ -199,8 +199,10 @@ Public Class MeasureDistance : Implements IMeasureDistance
     ''' <remarks></remarks>
     Private Function GetPoint(e As System.Windows.Forms.MouseEventArgs) As vp_Point
         Me._MousePoint = e.Location
-        ' This is reset so that a click with no vertex in range returns Nothing.
+        ' These are reset so that a click with no vertex in range returns Nothing, and so that
+        ' each click snaps to the vertex nearest to it.
         Me._tmpPoint = Nothing
+        Me._minMouseDistance = Double.MaxValue
         Me.SearchPoint(Me._Parent)
         Return Me._tmpPoint
     End Function
@@ -227,13 +229,13 @@ Public Class MeasureDistance : Implements IMeasureDistance
                     '起点
                     tmpDistance = System.Math.Sqrt(((Me._MousePoint.X - tmpL.StartPoint.XDraw) ^ 2) + ((Me._MousePoint.Y - tmpL.StartPoint.YDraw) ^ 2))
                     If (tmpDistance < Me._SnapRadius) And (tmpDistance < Me._minMouseDistance) Then
-                        tmpDistance = Me._minMouseDistance
+                        Me._minMouseDistance = tmpDistance
                         Me._tmpPoint = tmpL.StartPoint
                     End If
                     '终点
                     tmpDistance = System.Math.Sqrt(((Me._MousePoint.X - tmpL.EndPoint.XDraw) ^ 2) + ((Me._MousePoint.Y - tmpL.EndPoint.YDraw) ^ 2))
                     If (tmpDistance < 5) And (tmpDistance < Me._minMouseDistance) Then
-                        tmpDistance = Me._minMouseDistance
+                        Me._minMouseDistance = tmpDistance
                         Me._tmpPoint = tmpL.EndPoint
                     End If
                 ElseIf TypeOf comp.List(i) Is vp_PolyLine Then
@@ -241,7 +243,7 @@ Public Class MeasureDistance : Implements IMeasureDistance
                     For j As Int32 = 0 To tmpPL.Count - 1
                         tmpDistance = System.Math.Sqrt(((Me._MousePoint.X - tmpPL(j).XDraw) ^ 2) + ((Me._MousePoint.Y - tmpPL(j).YDraw) ^ 2))
                         If (tmpDistance < Me._SnapRadius) And (tmpDistance < Me._minMouseDistance) Then
-                            tmpDistance = Me._minMouseDistance
+                            Me._minMouseDistance = tmpDistance
                             Me._tmpPoint = tmpPL(j)
                         End If
                     Next
@@ -250,7 +252,7 @@ Public Class MeasureDistance : Implements IMeasureDistance
                     For j As Int32 = 0 To tmpPy.Count - 1
                         tmpDistance = System.Math.Sqrt(((Me._MousePoint.X - tmpPy(j).XDraw) ^ 2) + ((Me._MousePoint.Y - tmpPy(j).YDraw) ^ 2))
                         If (tmpDistance < Me._SnapRadius) And (tmpDistance < Me._minMouseDistance) Then
-                            tmpDistance = Me._minMouseDistance
+                            Me._minMouseDistance = tmpDistance
                             Me._tmpPoint = tmpPy(j)
                         End If
                     Next
@@ -258,7 +260,7 @@ Public Class MeasureDistance : Implements IMeasureDistance
                     Dim tmpC As vp_Circle = comp.List(i)
                     tmpDistance = System.Math.Sqrt(((Me._MousePoint.X - tmpC.MPoint.XDraw) ^ 2) + ((Me._MousePoint.Y - tmpC.MPoint.YDraw) ^ 2))
                     If (tmpDistance < Me._SnapRadius) And (tmpDistance < Me._minMouseDistance) Then
-                        tmpDistance = Me._minMouseDistance
+                        Me._minMouseDistance = tmpDistance
                         Me._tmpPoint = tmpC.MPoint
                     End If
                 End If

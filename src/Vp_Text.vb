@@ -308,11 +308,17 @@ Public Class vp_Text
         ' its old value if the failure comes before it is set.
         Try
             If Me.mFillColor <> Color.Transparent Then
-                g.FillRectangle(New SolidBrush(mFillColor), ZeroRectangle.Left, ZeroRectangle.Top, ZeroRectangle.Width, ZeroRectangle.Height)
+                Using fillBrush As New SolidBrush(mFillColor)
+                    g.FillRectangle(fillBrush, ZeroRectangle.Left, ZeroRectangle.Top, ZeroRectangle.Width, ZeroRectangle.Height)
+                End Using
             End If
-            g.DrawString(ContentText, _Font, New SolidBrush(Color), ZeroRectangle)
+            Using textBrush As New SolidBrush(Color)
+                g.DrawString(ContentText, _Font, textBrush, ZeroRectangle)
+            End Using
             If _Overline Then
-                g.DrawLine(New System.Drawing.Pen(Color, CurrentLineWith), ZeroRectangle.Left, ZeroRectangle.Top, ZeroRectangle.Left + ZeroRectangle.Width, ZeroRectangle.Top)
+                Using overlinePen As New System.Drawing.Pen(Color, CurrentLineWith)
+                    g.DrawLine(overlinePen, ZeroRectangle.Left, ZeroRectangle.Top, ZeroRectangle.Left + ZeroRectangle.Width, ZeroRectangle.Top)
+                End Using
             End If
             ' The inverted transform maps a mouse point back into the local text rectangle for
             ' IsMouseOver. It is taken before Restore so it still holds the insertion point, the

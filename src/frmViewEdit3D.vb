@@ -62,12 +62,18 @@ Public Class frmViewEdit3D
       Return MyBase.Picture
     End Get
     Set(ByVal aValue As vp_Picture)
+      ' The old picture's handlers leave ViewBox first, so only the shown picture turns.
+      If Picture IsNot Nothing Then
+        With CType(Picture.Viewport, vp_Viewport3D)
+          RemoveHandler ViewBox.MouseDown, AddressOf .MouseDown3D
+          RemoveHandler ViewBox.MouseMove, AddressOf .MouseMove3D
+          RemoveHandler ViewBox.MouseUp, AddressOf .MouseUp3D
+        End With
+      End If
       MyBase.Picture = aValue
 
       If aValue IsNot Nothing Then
         With CType(Picture.Viewport, vp_Viewport3D)
-          ' Handlers are never removed here, so each non-null assignment adds another set to
-          ' ViewBox.
           AddHandler ViewBox.MouseDown, AddressOf .MouseDown3D
           AddHandler ViewBox.MouseMove, AddressOf .MouseMove3D
           AddHandler ViewBox.MouseUp, AddressOf .MouseUp3D

@@ -167,7 +167,7 @@ Public Class vp_PartPicture
 
     Public Sub BringToFront(ByVal viewObj As vp_ViewBase, ByVal refrenceViewObj As vp_ViewBase)
         If m_ObjList.Contains(viewObj) Then
-            Dim idx As Integer = m_ObjList.Count
+            Dim idx As Integer = m_ObjList.Count - 1
             m_ObjList.Remove(viewObj)
             If m_ObjList.Contains(refrenceViewObj) Then
                 ' Looked up after removal, so the object lands right after the reference.
@@ -354,7 +354,7 @@ Public Class vp_PartPicture
         Dim min As New PointF(Single.MaxValue, Single.MaxValue)
         Dim max As New PointF(Single.MinValue, Single.MinValue)
 
-        ' An empty list keeps the previous bounds.
+        ' An empty list, or one with no visible child, keeps the previous bounds.
         If m_ObjList.Count = 0 Then Exit Sub
 
         ' Only visible children count. For example, children (0,0,10,5) and (20,-5,5,5) give X 0,
@@ -367,6 +367,7 @@ Public Class vp_PartPicture
                 max.Y = Math.Max(max.Y, m_ObjList(i).Bounds.Y + m_ObjList(i).Bounds.Height)
             End If
         Next
+        If max.X < min.X Then Exit Sub
 
         mBounds.X = min.X
         mBounds.Y = min.Y

@@ -164,6 +164,7 @@ Public NotInheritable Class vp_Picture
             If Visible Then
                 Call Me.Draw(objG)
             End If
+            objG.Dispose()
 
             If ViewPort.Cover IsNot Nothing Then
                 ViewPort.Cover.Refresh()

@@ -572,7 +572,9 @@ Public Class vp_Viewport
         l = pr.XDraw - pl.XDraw
         t = pl.YDraw - pr.YDraw
 
-        g.DrawRectangle(New Pen(color, 2), pl.XDraw, pl.YDraw - t, l, t)
+        Using boundsPen As New Pen(color, 2)
+            g.DrawRectangle(boundsPen, pl.XDraw, pl.YDraw - t, l, t)
+        End Using
 
     End Sub
 
@@ -994,17 +996,17 @@ Public Class vp_Viewport
     End Sub
     Public Sub Save(ByVal FileName As String, ByVal ImageFormat As System.Drawing.Imaging.ImageFormat)
         'Saving the actual image to a file
-        Dim bmp As Bitmap
         If m_Cover IsNot Nothing Then
-            bmp = New Bitmap(m_Cover.Width, m_Cover.Height)
-            If m_UnderCover IsNot Nothing Then
-                Dim g As Graphics = Graphics.FromImage(bmp)
-                g.DrawImage(m_UnderCover, 0, 0)
-                bmp.Save(FileName, ImageFormat)
-                g.Dispose()
-            ElseIf m_Cover.Image IsNot Nothing Then
-                m_Cover.Image.Save(FileName, ImageFormat)
-            End If
+            Using bmp As New Bitmap(m_Cover.Width, m_Cover.Height)
+                If m_UnderCover IsNot Nothing Then
+                    Using g As Graphics = Graphics.FromImage(bmp)
+                        g.DrawImage(m_UnderCover, 0, 0)
+                        bmp.Save(FileName, ImageFormat)
+                    End Using
+                ElseIf m_Cover.Image IsNot Nothing Then
+                    m_Cover.Image.Save(FileName, ImageFormat)
+                End If
+            End Using
         End If
     End Sub
     Public Function LConv(ByVal value As Double) As Double

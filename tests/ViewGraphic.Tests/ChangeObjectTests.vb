@@ -98,6 +98,12 @@ Public Class ChangeObjectTests
         Assert.Equal(-22, ln.EndPoint.X, 9)
         g.Mirror(New vp_Point(0, 0), 0)
         Assert.Equal(14, ln.EndPoint.Y, 9)
+        ' With every child hidden the group keeps its last bounds.
+        Dim kept = g.Bounds
+        ln.Visible = False : cir.Visible = False
+        g.Reset()
+        Assert.Equal(kept, g.Bounds)
+        ln.Visible = True : cir.Visible = True
 
         c.Draw()
         Dim before = {c.Viewport.Min.X, c.Viewport.Min.Y, c.Viewport.Max.X, c.Viewport.Max.Y}
@@ -144,6 +150,8 @@ Public Class ChangeObjectTests
         Assert.Equal({b, d, a, e}, c.Picture.List)
         c.Picture.BringToBack(e, d)
         Assert.Equal({b, e, d, a}, c.Picture.List)
+        c.Picture.BringToFront(b, New vp_Line())
+        Assert.Equal({e, d, a, b}, c.Picture.List)
         c.Picture(a) = -3
         Assert.Equal(0, c.Picture(a))
         Assert.Equal(-1, c.Picture(New vp_Line()))

@@ -53,6 +53,8 @@ Public Class GeoTests
         Assert.False(Geo.PointInPolygon(u, New PointF(1.5, 2)))
         Assert.True(Geo.PointInPolygon(u, New PointF(1.5, 1)))
         Assert.False(Geo.PointInPolygon({New PointF(0, 0), New PointF(3, 0)}, New PointF(1, 0)))
+        ' The ray from the middle of a diamond runs through its right corner: one crossing.
+        Assert.True(Geo.PointInPolygon({New PointF(0, -1), New PointF(1, 0), New PointF(0, 1), New PointF(-1, 0)}, New PointF(0, 0)))
     End Sub
 
     <Fact>

@@ -56,7 +56,8 @@ Public Class MeasureTests
         Dim outer As New vp_PartPicture(), inner As New vp_PartPicture()
         Dim poly As New vp_Polygon(), pl As New vp_PolyLine(), circle As New vp_Circle()
         c.Picture.Add(outer) : outer.Add(inner) : inner.Add(poly) : outer.Add(pl) : outer.Add(circle)
-        poly.CreatePoints(3) : poly.SetPoint(0, 50, 25) : poly.SetPoint(1, 60, 25) : poly.SetPoint(2, 50, 35)
+        ' (52,25) at (103.2,50) is in reach of the first click too, but farther than (50,25).
+        poly.CreatePoints(3) : poly.SetPoint(0, 50, 25) : poly.SetPoint(1, 52, 25) : poly.SetPoint(2, 50, 35)
         pl.CreatePoints(2) : pl.SetPoint(0, 25, 0) : pl.SetPoint(1, 25, 10)
         circle.SetValue(75, 25, 10)
         c.Draw()

@@ -101,6 +101,17 @@ Public Class View3DTests
             f.deltaMove = 25
             f.ClickButton("tsbMoveX")
             Assert.Equal(25 * s, o.XDraw - x0, 3)
+            ' Once another picture is shown, a drag on the box no longer turns the first one.
+            Dim other As New vp_Picture(New vp_Viewport3D())
+            other.Add(yAxis.Clone())
+            f.Picture = other
+            Dim x1 = line.EndPoint.XDraw
+            For Each ev In {"OnMouseDown", "OnMouseMove", "OnMouseUp"}
+                GetType(Control).GetMethod(ev, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                    .Invoke(vp.Cover, {New MouseEventArgs(MouseButtons.Left, 1, If(ev = "OnMouseDown", 100, 140), 50, 0)})
+            Next
+            vp.Refresh()
+            Assert.Equal(x1, line.EndPoint.XDraw)
         End Using
     End Sub
 
