@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 3: Move, Drive, Mirror and Scaling of shapes and groups, a group's own transformation
+''' Move, Drive, Mirror and Scaling of shapes and groups, a group's own transformation
 ''' and hit area, z-order, Clone and Clear.
 ''' </summary>
 Public Class ChangeObjectTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 4: dimension lines measure, format and label a length in the viewport's units and draw
+''' Dimension lines measure, format and label a length in the viewport's units and draw
 ''' their extension lines, strokes and arrows.
 ''' </summary>
 Public Class DimensionLineTests

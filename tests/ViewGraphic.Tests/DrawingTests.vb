@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 1: a drawing of every shape reaches the UnderCover bitmap and the cover; hidden objects
+''' A drawing of every shape reaches the UnderCover bitmap and the cover; hidden objects
 ''' neither draw nor widen the limits.
 ''' </summary>
 Public Class DrawingTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 6: vp_Picture.DXF writes the visible drawing as an ASCII DXF file in the secondary unit.
+''' vp_Picture.DXF writes the visible drawing as an ASCII DXF file in the secondary unit.
 ''' </summary>
 Public Class DxfTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 14: the Geo helpers and the edge cases their comments document.
+''' The Geo helpers and the edge cases their comments document.
 ''' </summary>
 Public Class GeoTests
 

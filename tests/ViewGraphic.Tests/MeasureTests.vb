@@ -1,5 +1,5 @@
 ''' <summary>
-''' Measuring a distance by clicking two vertices of the drawing (job 9).
+''' Measuring a distance by clicking two vertices of the drawing.
 ''' </summary>
 Public Class MeasureTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Image files, printing and the context menu of a picture (jobs 7, 8 and 13).
+''' Image files, printing and the context menu of a picture.
 ''' </summary>
 Public Class OutputTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 5: text alignment, direction, overline and fill; the viewport font reaches the texts;
+''' Text alignment, direction, overline and fill; the viewport font reaches the texts;
 ''' black-and-white and fax colours.
 ''' </summary>
 Public Class TextTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The 3D viewport and the 3D and 2D viewer forms (jobs 11 and 12).
+''' The 3D viewport and the 3D and 2D viewer forms.
 ''' </summary>
 Public Class View3DTests
 
