@@ -234,7 +234,7 @@ Public Class MeasureDistance : Implements IMeasureDistance
                     End If
                     '终点
                     tmpDistance = System.Math.Sqrt(((Me._MousePoint.X - tmpL.EndPoint.XDraw) ^ 2) + ((Me._MousePoint.Y - tmpL.EndPoint.YDraw) ^ 2))
-                    If (tmpDistance < 5) And (tmpDistance < Me._minMouseDistance) Then
+                    If (tmpDistance < Me._SnapRadius) And (tmpDistance < Me._minMouseDistance) Then
                         Me._minMouseDistance = tmpDistance
                         Me._tmpPoint = tmpL.EndPoint
                     End If
