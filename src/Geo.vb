@@ -40,14 +40,13 @@ Public Class Geo
         ' Example: P0=(0,0), P1=(1,0), P2=(0,1) gives a cosine of 0 and a result of 90.
         Dim v1 As New vp_Point(P1.X - P0.X, P1.Y - P0.Y)
         Dim v2 As New vp_Point(P2.X - P0.X, P2.Y - P0.Y)
-        Dim Costheta As Double
-        ' Despite its name, this holds the product of the two vector lengths, which is the
-        ' denominator of the cosine.
-        Costheta = Math.Sqrt(v1.X ^ 2 + v1.Y ^ 2) * Math.Sqrt(v2.X ^ 2 + v2.Y ^ 2)
+        Dim lengthProduct As Double
+        ' The product of the two vector lengths is the denominator of the cosine.
+        lengthProduct = Math.Sqrt(v1.X ^ 2 + v1.Y ^ 2) * Math.Sqrt(v2.X ^ 2 + v2.Y ^ 2)
         ' If either point coincides with P0, a vector has zero length and 0 is returned instead of
         ' dividing by zero.
-        If Costheta = 0 Then Return 0
-        Return Math.Acos((v1.X * v2.X + v1.Y * v2.Y) / Costheta) / Math.PI * 180
+        If lengthProduct = 0 Then Return 0
+        Return Math.Acos((v1.X * v2.X + v1.Y * v2.Y) / lengthProduct) / Math.PI * 180
     End Function
     ''' <summary>
     ''' 求出两条直线夹角
@@ -404,7 +403,6 @@ Public Class Geo
     ''' <returns>True为点在直线上，否则不在</returns>
     Public Shared Function IsPointOfLine(lX1 As Double, lY1 As Double, lX2 As Double, lY2 As Double, Px As Double, Py As Double, Distancetolerance As Double) As Boolean
         Try
-            Dim d As Double = Distancetolerance
             Dim L As Double = Distance(lX1, lY1, lX2, lY2)
             Dim LP1 As Double = Distance(lX1, lY1, Px, Py)
             Dim LP2 As Double = Distance(lX2, lY2, Px, Py)
@@ -423,7 +421,7 @@ Public Class Geo
                 Return True
             End If
             ' This is the perpendicular distance; it is 3 in the example above.
-            If Math.Sqrt(LP1 ^ 2 - Up ^ 2) < d Then
+            If Math.Sqrt(LP1 ^ 2 - Up ^ 2) < Distancetolerance Then
                 Return True
             End If
         Catch ex As Exception
@@ -449,14 +447,12 @@ Public Class Geo
             norm_length = Math.Sqrt((P2.X - P1.X) ^ 2 + (P2.Y - P1.Y) ^ 2)
             ' When P1 and P2 coincide, 0 is returned rather than the distance to that point.
             If norm_length = 0 Then Return 0
-            Dim cross As Double
-            ' Despite its name, cross is the dot product divided by the length, i.e. P's
-            ' projection along the line. The result is the Pythagorean remainder to the infinite
-            ' line. Example: P1 (0,0), P2 (4,0), P (1,3) give cross=1 and sqrt(10-1)=3.
-            cross = ((P2.X - P1.X) * (P.X - P1.X) + (P2.Y - P1.Y) * (P.Y - P1.Y)) / norm_length
-            Dim P_length As Double
-            P_length = System.Math.Sqrt((P.X - P1.X) ^ 2 + (P.Y - P1.Y) ^ 2 - cross ^ 2)
-            Return P_length
+            Dim projection As Double
+            ' The dot product divided by the length is P's projection along the line. The result
+            ' is the Pythagorean remainder to the infinite line. Example: P1 (0,0), P2 (4,0), P
+            ' (1,3) give projection=1 and sqrt(10-1)=3.
+            projection = ((P2.X - P1.X) * (P.X - P1.X) + (P2.Y - P1.Y) * (P.Y - P1.Y)) / norm_length
+            Return System.Math.Sqrt((P.X - P1.X) ^ 2 + (P.Y - P1.Y) ^ 2 - projection ^ 2)
         Catch ex As Exception
             Return 0
         End Try
@@ -474,12 +470,10 @@ Public Class Geo
     '''<param name="X">已知此点的X坐标，求Y</param>
     ''' <remarks></remarks>
     Public Shared Function Interpolation(X1 As Double, Y1 As Double, X2 As Double, Y2 As Double, X As Double) As Double
-        Dim tt As Double
         ' If X1 equals X2, 0 is returned, which cannot be told apart from a real result of 0. X
         ' outside X1..X2 extrapolates. Example: (0,0),(2,4) with X=1 gives 2.
         If X2 - X1 <> 0 Then
-            tt = ((Y2 - Y1) * (X - X1) / (X2 - X1)) + Y1
-            Return tt
+            Return ((Y2 - Y1) * (X - X1) / (X2 - X1)) + Y1
         End If
         Return 0
     End Function
