@@ -564,7 +564,7 @@ Public Class vp_Viewport
         Dim pl As vp_Point = New vp_Point(viewObject.Bounds.Left, viewObject.Bounds.Top)
         ' Width and Height are added to Left and Top, so when Height is positive pr lies above
         ' pl on screen. The rectangle is drawn from pr's screen Y downwards with height t.
-        Dim pr As vp_Point = New vp_Point(viewObject.Bounds.Left + +viewObject.Bounds.Width, viewObject.Bounds.Top + viewObject.Bounds.Height)
+        Dim pr As vp_Point = New vp_Point(viewObject.Bounds.Left + viewObject.Bounds.Width, viewObject.Bounds.Top + viewObject.Bounds.Height)
         TransformPoint(pl)
         TransformPoint(pr)
         Dim l, t As Single
@@ -1287,12 +1287,11 @@ Public Class vp_Viewport
     End Sub
 
     Private Sub m_Cover_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles m_Cover.MouseWheel
-        Dim numberOfTextLinesToMove As Integer = e.Delta
         ' Only the sign of Delta is used. Each wheel event is one 0.25 step around the mouse
         ' however far the wheel turned, and zero counts as zoom in.
-        If numberOfTextLinesToMove >= 0 Then
+        If e.Delta >= 0 Then
             ZoomCenter(0.25, e, 0, 0)
-        ElseIf numberOfTextLinesToMove < 0 Then
+        ElseIf e.Delta < 0 Then
             ZoomCenter(-0.25, e, 0, 0)
         End If
 
@@ -1341,8 +1340,7 @@ Public Class vp_Viewport
     End Sub
     Private Sub OnMouseOverChanged(ByVal mouseOver As IMouseOver)
 
-        Dim cea As New MouseOverEventArgs(mouseOver)
-        RaiseEvent MouseOverChanged(Me, cea)
+        RaiseEvent MouseOverChanged(Me, New MouseOverEventArgs(mouseOver))
 
     End Sub
     Protected Sub OnCoverChanged()
@@ -1424,8 +1422,7 @@ Public Class vp_Viewport
     Private Sub OnMouseDrag(ByVal e As MouseEventArgs)
         ' m_MouseStart still holds the press position during a drag, since only panning
         ' updates it, so the args carry the drag origin.
-        Dim cea As New MouseDragArgs(m_MouseStart, e.Button, e.Clicks, e.X, e.Y, e.Delta, _activeDragable)
-        RaiseEvent MouseDrag(Me, cea)
+        RaiseEvent MouseDrag(Me, New MouseDragArgs(m_MouseStart, e.Button, e.Clicks, e.X, e.Y, e.Delta, _activeDragable))
 
     End Sub
 
