@@ -115,16 +115,16 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
 
         ' GDI+ DrawArc counts angles clockwise, so the counter-clockwise world angle taken from
         ' the points is negated.
-        Dim di As Double = -CSng(Math.Atan2((mStartAnglePoint.Y - MPoint.Y), (mStartAnglePoint.X - MPoint.X)) * 180 / Math.PI)
-        Dim an As Double = -CSng(Math.Atan2((mEndAnglePoint.Y - MPoint.Y), (mEndAnglePoint.X - MPoint.X)) * 180 / Math.PI)
+        Dim startAngle As Double = -CSng(Math.Atan2((mStartAnglePoint.Y - MPoint.Y), (mStartAnglePoint.X - MPoint.X)) * 180 / Math.PI)
+        Dim endAngle As Double = -CSng(Math.Atan2((mEndAnglePoint.Y - MPoint.Y), (mEndAnglePoint.X - MPoint.X)) * 180 / Math.PI)
 
         ' Both angles are brought into (-360, 0].
-        If di > 0 Then di -= 360
-        If an > 0 Then an -= 360
+        If startAngle > 0 Then startAngle -= 360
+        If endAngle > 0 Then endAngle -= 360
 
-        ' This keeps an <= di, so the sweep is zero or negative. For example, start 270° and end
-        ' 90° give di = -270 → 90 and an = -90, so the sweep is -180.
-        If an > di Then di += 360 'Wegen Formel an-di
+        ' This keeps endAngle <= startAngle, so the sweep is zero or negative. For example, start
+        ' 270° and end 90° give startAngle = -270 → 90 and endAngle = -90, so the sweep is -180.
+        If endAngle > startAngle Then startAngle += 360 'Wegen Formel endAngle-startAngle
 
         ' The rectangle below reads XDraw/YDraw of both points, so both must be transformed first.
         Call Viewport.TransformPoint(mMPoint)
@@ -140,8 +140,8 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
         If ArcRectangle.Height > 0 And ArcRectangle.Width > 0 Then
             objG.DrawArc(m_Pen, _
                           ArcRectangle, _
-                          CSng(di), _
-                          CSng(an - di))
+                          CSng(startAngle), _
+                          CSng(endAngle - startAngle))
         End If
 
         m_Pen.Dispose()
@@ -157,21 +157,21 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
         Dim MP As vp_Point = Viewport.GetTransformPoint(MPoint)
         Dim AP As vp_Point = Viewport.GetTransformPoint(mStartAnglePoint)
         Dim EP As vp_Point = Viewport.GetTransformPoint(mEndAnglePoint)
-        Dim di As Single = CSng(Math.Atan2((AP.Y - MP.Y), (AP.X - MP.X)) * 180 / Math.PI)
-        Dim an As Single = CSng(Math.Atan2((EP.Y - MP.Y), (EP.X - MP.X)) * 180 / Math.PI)
+        Dim startAngle As Single = CSng(Math.Atan2((AP.Y - MP.Y), (AP.X - MP.X)) * 180 / Math.PI)
+        Dim endAngle As Single = CSng(Math.Atan2((EP.Y - MP.Y), (EP.X - MP.X)) * 180 / Math.PI)
 
-        If di < 0 Then
-            di += CSng(360)
+        If startAngle < 0 Then
+            startAngle += 360
         End If
 
-        If an < 0 Then
-            an += CSng(360)
+        If endAngle < 0 Then
+            endAngle += 360
         End If
 
 
-        ' Keeps an >= di. For example, start 300 and end 60 make di = -60.
-        If an < di Then
-            di -= CSng(360)
+        ' Keeps endAngle >= startAngle. For example, start 300 and end 60 make startAngle = -60.
+        If endAngle < startAngle Then
+            startAngle -= 360
         End If
 
         With Viewport
@@ -181,8 +181,8 @@ Public NotInheritable Class vp_Arc : Inherits vp_LineBase
                                        .LConv(MP.Y), _
                                        .LConv(MP.Z), _
                                        .LConv(_Radius), _
-                                       di, _
-                                       an)
+                                       startAngle, _
+                                       endAngle)
         End With
 
     End Sub 'DXF
