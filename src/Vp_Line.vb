@@ -138,18 +138,19 @@ Public Class vp_Line
     ''' </summary>
     Private maxAbstLine As Double = 3
     Public Overrides Function IsMouseOver(ByRef e As System.Windows.Forms.MouseEventArgs) As Boolean
-        Dim Breite As Double = Geo.Distance(mStartPoint.XDraw, mStartPoint.YDraw, mEndPoint.XDraw, mEndPoint.YDraw)
+        Dim lineLength As Double = Geo.Distance(mStartPoint.XDraw, mStartPoint.YDraw, mEndPoint.XDraw, mEndPoint.YDraw)
         Dim Distanz1 As Double = Geo.Distance(mStartPoint.XDraw, mStartPoint.YDraw, e.X, e.Y)
         Dim Distanz2 As Double = Geo.Distance(mEndPoint.XDraw, mEndPoint.YDraw, e.X, e.Y)
         ' A zero-length line is never hit, which also avoids dividing by zero below.
-        If Breite = 0 Then Return False
-        ' By the law of cosines, bct is the distance from the start point to the foot of the
-        ' perpendicular from the mouse. Example: length 10, mouse 4 along and 2 off the line gives
-        ' d1²=20, d2²=40, bct=(20-40+100)/20=4 and a distance of sqrt(20-16)=2, which is under 3.
-        Dim bct As Double = (Pow(Distanz1, 2) - Pow(Distanz2, 2) + Pow(Breite, 2)) / (2 * Breite)
+        If lineLength = 0 Then Return False
+        ' By the law of cosines, footDistance is the distance from the start point to the foot of
+        ' the perpendicular from the mouse. Example: length 10, mouse 4 along and 2 off the line
+        ' gives d1²=20, d2²=40, footDistance=(20-40+100)/20=4 and a distance of sqrt(20-16)=2,
+        ' which is under 3.
+        Dim footDistance As Double = (Pow(Distanz1, 2) - Pow(Distanz2, 2) + Pow(lineLength, 2)) / (2 * lineLength)
         ' Points beyond either end are not hits, even when close to that end.
-        If bct < 0 Or bct > Breite Then Return False
-        If Sqrt(Pow(Distanz1, 2) - Pow(bct, 2)) < maxAbstLine Then
+        If footDistance < 0 Or footDistance > lineLength Then Return False
+        If Sqrt(Pow(Distanz1, 2) - Pow(footDistance, 2)) < maxAbstLine Then
             Return True
         Else
             Return False
