@@ -90,7 +90,7 @@ Public Class frmViewEdit3D
 
   Private Sub ModelToolStripButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
-    If Picture Is Nothing = True Then Exit Sub
+    If Picture Is Nothing Then Exit Sub
 
     With CType(Picture.Viewport, vp_Viewport3D)
       If TypeOf Picture.Viewport Is vp_Viewport3D Then
@@ -99,7 +99,7 @@ Public Class frmViewEdit3D
         .Rot3D.Init()
 
         If sender Is tsbModelTop Then
-          ' noting
+          ' nothing
         ElseIf sender Is tsbModelBottom Then
           .Rot3D.RotX(180.0)
         ElseIf sender Is tsbModelLeft Then
@@ -138,7 +138,7 @@ Public Class frmViewEdit3D
 
   Private Sub MoveDriveToolStripButton_Click(ByVal sender As Object, ByVal e As EventArgs)
 
-    If Picture Is Nothing = True Then Exit Sub
+    If Picture Is Nothing Then Exit Sub
 
     With CType(Picture.Viewport, vp_Viewport3D)
       If TypeOf Picture.Viewport Is vp_Viewport3D Then
@@ -212,7 +212,7 @@ Public Class frmViewEdit3D
 
   Public Property deltaMove() As Double
     Get
-      Return CDbl(_deltaMove)
+      Return _deltaMove
     End Get
     Set(ByVal aValue As Double)
       ' The value is stored as Single, so a Double passed in loses precision beyond about 7
@@ -223,7 +223,7 @@ Public Class frmViewEdit3D
 
   Public Property deltaAngle() As Double
     Get
-      Return CDbl(_deltaAngle)
+      Return _deltaAngle
     End Get
     Set(ByVal aValue As Double)
       _deltaAngle = CSng(aValue)

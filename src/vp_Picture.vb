@@ -82,8 +82,8 @@ Public NotInheritable Class vp_Picture
         MyBase.New(_Viewport)
 
         m_BackColor = Color.White
-        Me._MeasureDistance = New MeasureDistance(CType(Me, vp_Picture))
-        Me._ContextMenuProvider = New ContextMenuProvider(CType(Me, vp_Picture))
+        Me._MeasureDistance = New MeasureDistance(Me)
+        Me._ContextMenuProvider = New ContextMenuProvider(Me)
         mViewPort = _Viewport
     End Sub
 
@@ -156,7 +156,7 @@ Public NotInheritable Class vp_Picture
     Private Sub mViewPort_Change() Handles mViewPort.Change
         If ViewPort.UnderCover IsNot Nothing Then
             Dim objG As Graphics
-            objG = Graphics.FromImage(CType(ViewPort.UnderCover, Image))
+            objG = Graphics.FromImage(ViewPort.UnderCover)
 
             ' The background is skipped only when clearing and frozen at the same time.
             If _IsClearing = False Or ViewPort.IsFrozen = False Then objG.Clear(m_BackColor)
