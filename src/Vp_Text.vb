@@ -337,12 +337,12 @@ Public Class vp_Text
         ' base font size. With 10 over 8 it becomes the equivalent of 125 mm.
         Dim Textheight As Double = MeasureConvert.Obj.ConvL(100.0, vp_Viewport.eLongMeasure.e_MM, Viewport.SecondaryLMeasure)
         Textheight *= Viewport.CurrentFontSize / Viewport.BaseFontSize
-        Dim _Alignment As Byte
+        Dim alignment As Byte
         ' These codes are the DXF horizontal justification values: 0 left, 1 center, 2 right.
         Select Case _HorizontalAlignment
-            Case StringAlignment.Near : _Alignment = 0
-            Case StringAlignment.Center : _Alignment = 1
-            Case StringAlignment.Far : _Alignment = 2
+            Case StringAlignment.Near : alignment = 0
+            Case StringAlignment.Center : alignment = 1
+            Case StringAlignment.Far : alignment = 2
         End Select
         Dim Angle As Double = Angle_DEG
         ' One full turn is added, so -30 is exported as 330; angles below -360 stay negative.
@@ -361,7 +361,7 @@ Public Class vp_Text
                 Case StringAlignment.Center : Y = Viewport.LConv(Y) - Textheight / 2 * DXFFormat.TextHeightFactor
                 Case StringAlignment.Far : Y = Viewport.LConv(Y)
             End Select
-            DXFFormat.Obj.DXF_Text(DXFLayer, _DXFColor, .LConv(X), Y, .LConv(Z), Textheight, _Alignment, Angle, DXFText)
+            DXFFormat.Obj.DXF_Text(DXFLayer, _DXFColor, .LConv(X), Y, .LConv(Z), Textheight, alignment, Angle, DXFText)
         End With
     End Sub
 

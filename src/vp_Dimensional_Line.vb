@@ -458,7 +458,7 @@ Imports System.Math
     SetTextPointAndAngle(objG, Linie(0).StartPoint, Linie(0).EndPoint)
     Dim mSize As SizeF = mDLText.MeasureString(objG)
 
-    Dim oldAngle As Boolean = False
+    Dim restoreAngle As Boolean = False
 
     ' Only centred labels with auto rotation are stood upright, and only when they are wider
     ' than tall and wider than 105% of the on-screen line length. Example: a 110 px label on a
@@ -468,7 +468,7 @@ Imports System.Math
         ' The angle is changed only for this draw and restored afterwards, so TextWinkel keeps
         ' the value computed for the line.
         mDLText.Angle = (_DriveAngle) * Math.PI / 180.0# + TextWinkel - PI
-        oldAngle = True
+        restoreAngle = True
       End If
 
       mDLText.DirectionAlignment = vp_Text.DirectionTextAlign.BottomToTop
@@ -478,7 +478,7 @@ Imports System.Math
 
     MyBase.Draw(objG)
 
-    If oldAngle Then
+    If restoreAngle Then
       mDLText.Angle = TextWinkel
     End If
 
